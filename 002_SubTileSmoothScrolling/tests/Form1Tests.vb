@@ -8,8 +8,12 @@ Public Class Form1Tests
         target.GetType().GetMethod(method, Hidden).Invoke(target, New Object() {e})
     End Sub
 
+    Private Shared Function TimerOf(ByVal form As Form1) As Timer
+        Return GetType(Form1).GetProperty("timer1", Hidden).GetValue(form, Nothing)
+    End Function
+
     Private Shared Sub Tick(ByVal form As Form1, ByVal times As Integer)
-        Dim timer1 As Object = GetType(Form1).GetProperty("timer1", Hidden).GetValue(form, Nothing)
+        Dim timer1 As Timer = TimerOf(form)
         For i As Integer = 1 To times
             Raise(timer1, "OnTick", EventArgs.Empty)
         Next
@@ -89,7 +93,7 @@ Public Class Form1Tests
         Dim form As New Form1
         form.Show()
         Dim surface As PictureBox = form.Controls(0)
-        Dim timer1 As Timer = GetType(Form1).GetProperty("timer1", Hidden).GetValue(form, Nothing)
+        Dim timer1 As Timer = TimerOf(form)
 
         form.Close()
 
