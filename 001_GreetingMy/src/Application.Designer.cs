@@ -4,7 +4,6 @@ namespace Greeting.My
     using Microsoft.VisualBasic;
     using System;
     using System.Diagnostics;
-    using Greeting.My;
     
         [global::System.ComponentModel.EditorBrowsableAttribute(global::System.ComponentModel.EditorBrowsableState.Never)]
         [global::System.CodeDom.Compiler.GeneratedCodeAttribute("MyTemplate", "8.0.0.0")]
@@ -22,7 +21,6 @@ namespace Greeting.My
     using Microsoft.VisualBasic;
     using System;
     using System.Diagnostics;
-    using Greeting.My;
     
         [global::System.CodeDom.Compiler.GeneratedCodeAttribute("MyTemplate", "8.0.0.0")]
         [global::System.ComponentModel.EditorBrowsableAttribute(global::System.ComponentModel.EditorBrowsableState.Never)]
